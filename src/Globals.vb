@@ -8,6 +8,8 @@ Imports Office = Microsoft.Office.Core
  Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Tools.Office.ProgrammingModel.dll", "15.0.0.0")> _
 Partial Friend NotInheritable Class Globals
 
+    Private Shared _ThisAddIn As ThisAddIn
+
     Private Shared _factory As Global.Microsoft.Office.Tools.Outlook.Factory
 
     Private Shared _ThisRibbonCollection As ThisRibbonCollection
