@@ -29,9 +29,9 @@ Friend Module Functions
             line = line.Trim()
             If line.StartsWith("[") AndAlso line.EndsWith("]") Then
                 inSection = String.Equals(line.Substring(1, line.Length - 2), section, StringComparison.OrdinalIgnoreCase)
-            ElseIf inSection AndAlso line.Contains("=") Then
+            ElseIf inSection Then
                 Dim eq As Integer = line.IndexOf("="c)
-                If String.Equals(line.Substring(0, eq).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
+                If eq > 0 AndAlso String.Equals(line.Substring(0, eq).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
                     Return line.Substring(eq + 1).Trim()
                 End If
             End If
