@@ -1,15 +1,11 @@
-Imports Microsoft.Office
 Imports Microsoft.Office.Core
 Imports Office = Microsoft.Office.Core
 Imports Outlook = Microsoft.Office.Interop.Outlook
-Imports System.Windows.Forms
-Imports System.Drawing
 Imports System
 Imports System.IO
 Imports System.Reflection
 Imports System.Runtime.InteropServices
 Imports Microsoft.VisualBasic
-Imports System.Xml
 
 ''' <summary>
 ''' Office finds and invokes the ribbon callbacks through COM, so the class must stay COM-visible
