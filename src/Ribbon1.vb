@@ -113,14 +113,11 @@ Public Class Ribbon1
             Case "btnSyncMulti"
                 ' Every & is removed from the sync labels, while the SMS and call labels keep
                 ' theirs.
-                aLabel = Replace(pLng("Menu_MultiSync", "Main", "Run MultiSync"), "&", "")
-                Return aLabel
+                Return Replace(pLng("Menu_MultiSync", "Main", "Run MultiSync"), "&", "")
             Case "btnSyncPb"
-                aLabel = Replace(pLng("SyncPhonebook", "MultiSync", "Sync phonebook"), "&", "")
-                Return aLabel
+                Return Replace(pLng("SyncPhonebook", "MultiSync", "Sync phonebook"), "&", "")
             Case "btnSyncOrg"
-                aLabel = Replace(pLng("SyncOrganizer", "MultiSync", "Sync organizer"), "&", "")
-                Return aLabel
+                Return Replace(pLng("SyncOrganizer", "MultiSync", "Sync organizer"), "&", "")
             Case "idxDialHome"
                 ' Dial labels do not return here; they fall through so the contact's number can be
                 ' appended.
@@ -134,17 +131,13 @@ Public Class Ribbon1
             Case "idxDialOther"
                 aLabel = lngOther
             Case "idxSendMulti"
-                aLabel = pLng("WriteSMS", "Main", "Write &SMS")
-                Return aLabel
+                Return pLng("WriteSMS", "Main", "Write &SMS")
             Case "idxSend"
-                aLabel = pLng("WriteSMS", "Main", "Write &SMS")
-                Return aLabel
+                Return pLng("WriteSMS", "Main", "Write &SMS")
             Case "idxDial"
-                aLabel = pLng("Call", "KontextMenu", "&Call")
-                Return aLabel
+                Return pLng("Call", "KontextMenu", "&Call")
             Case "groupSync"
-                aLabel = pLng("Sync", "Toolbars", "Sync")
-                Return aLabel
+                Return pLng("Sync", "Toolbars", "Sync")
             Case Else
         End Select
         If TypeName(control.Context) = "Selection" Then
